@@ -205,7 +205,7 @@ Partial Public Class NavigationView
             ' remove the unneeded node if local or UCB
             Dim rivNode As TreeNode = tvwVMMenu.Nodes.Find("nodeReissueFItoVendor", True)(0)
             If Not rivNode Is Nothing Then
-                tvwVMMenu.Nodes.Remove(rivNode)
+                rivNode.Remove()
             End If
         End If
 
@@ -213,11 +213,11 @@ Partial Public Class NavigationView
             ' remove node if using EBT
             Dim fbNode As TreeNode = tvwVMMenu.Nodes.Find("nodeFoodBenefits", True)(0)
             If Not fbNode Is Nothing Then
-                tvwVMMenu.Nodes.Remove(fbNode)
+                fbNode.Remove()
             End If
             fbNode = tvwVMMenu.Nodes.Find("nodeSurveyResults", True)(0)
             If Not fbNode Is Nothing Then
-                tvwVMMenu.Nodes.Remove(fbNode)
+                fbNode.Remove()
             End If
             Dim eot As Boolean? = _presenter.IsOnlineEBT()
             ' A Nothing result counts as not online, so daily activity is removed and auto recon
@@ -225,49 +225,49 @@ Partial Public Class NavigationView
             If eot.HasValue AndAlso eot.Value Then 'online EBT won't have RSR so Food Benefit Reports need to take these node off
                 fbNode = tvwVMMenu.Nodes.Find("NodeAutoReconFiles", True)(0)
                 If Not fbNode Is Nothing Then
-                    tvwVMMenu.Nodes.Remove(fbNode)
+                    fbNode.Remove()
                 End If
                 fbNode = tvwVMMenu.Nodes.Find("NodeClaimErrors", True)(0)
                 If Not fbNode Is Nothing Then
-                    tvwVMMenu.Nodes.Remove(fbNode)
+                    fbNode.Remove()
                 End If
                 Dim host As String = _presenter.EBTDeliveryHost()
                 ' Exact, case-sensitive match on CDP.
                 If Not String.IsNullOrWhiteSpace(host) AndAlso host = "CDP" Then
                     fbNode = tvwVMMenu.Nodes.Find("NodeAdjustments", True)(0)
                     If Not fbNode Is Nothing Then
-                        tvwVMMenu.Nodes.Remove(fbNode) 'CDP EBT vendor must use MIS Vendor Maint and will not have Adjustments
+                        fbNode.Remove() 'CDP EBT vendor must use MIS Vendor Maint and will not have Adjustments
                     End If
                 End If
 
             Else
                 fbNode = tvwVMMenu.Nodes.Find("nodeDailyActivity", True)(0)
                 If Not fbNode Is Nothing Then
-                    tvwVMMenu.Nodes.Remove(fbNode)
+                    fbNode.Remove()
                 End If
             End If
         Else 'FB only uses RSR for local and UCB
             Dim fBDetailReportnode As TreeNode = Nothing
             fBDetailReportnode = tvwVMMenu.Nodes.Find("NodeAdjustments", True)(0)
             If Not fBDetailReportnode Is Nothing Then
-                tvwVMMenu.Nodes.Remove(fBDetailReportnode)
+                fBDetailReportnode.Remove()
             End If
             fBDetailReportnode = tvwVMMenu.Nodes.Find("NodeAutoReconFiles", True)(0)
             If Not fBDetailReportnode Is Nothing Then
-                tvwVMMenu.Nodes.Remove(fBDetailReportnode)
+                fBDetailReportnode.Remove()
             End If
             fBDetailReportnode = tvwVMMenu.Nodes.Find("nodeDailyActivity", True)(0)
             If Not fBDetailReportnode Is Nothing Then
-                tvwVMMenu.Nodes.Remove(fBDetailReportnode)
+                fBDetailReportnode.Remove()
             End If
             fBDetailReportnode = tvwVMMenu.Nodes.Find("NodeClaimErrors", True)(0)
             If Not fBDetailReportnode Is Nothing Then
-                tvwVMMenu.Nodes.Remove(fBDetailReportnode)
+                fBDetailReportnode.Remove()
             End If
             'remove RSR and RSR reports for online
             fBDetailReportnode = tvwVMMenu.Nodes.Find("nodeRSR", True)(0)
             If Not fBDetailReportnode Is Nothing Then
-                tvwVMMenu.Nodes.Remove(fBDetailReportnode)
+                fBDetailReportnode.Remove()
             End If
         End If
 
