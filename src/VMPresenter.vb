@@ -961,7 +961,7 @@ Partial Public MustInherit Class VMPresenter(Of tview)
 
        <CommandHandler("edf")> _
            Public Sub OnDemographicsSummaryPrintout(ByVal sender As Object, ByVal e As EventArgs)
-           _vmDemogSummary.OnPrintClick()
+           Printclick(sender, e)
        End Sub
 
        <CommandHandler("NewVendor")> _
