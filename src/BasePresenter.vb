@@ -514,7 +514,7 @@ Public MustInherit Class BasePresenter(Of TView)
 
 #Region "Get Child to validate helper function"
     Public Function GetChildToValidate(Of ParentType, ChildType)(ByVal currentObject As ParentType, ByVal grid As WICDataGridView) As ChildType
-
+        Return GetChildToValidate(Of ChildType)(currentObject, grid)
     End Function
     Public Function GetChildToValidate(Of ChildType)(ByVal currentObject As Object, ByVal grid As WICDataGridView) As ChildType
         ' When user initiates a delete action by clicking the grid's delete 

@@ -911,16 +911,15 @@ Partial Public MustInherit Class VMPresenter(Of tview)
        <EventPublication("FileMenuDelete", PublicationScope.Global)> _
        Public Event DeleteDocumentScanFileMenu As EventHandler(Of Infrastructure.Interface.EventArgs(Of String))
 	Protected Overrides Sub Dispose(ByVal disposing As Boolean)
-		' The base is disposed first. Then the service references are dropped and the header
-		' is disposed.
+		' The header is disposed first, while the base still knows the unit of work that keeps
+		' the header in place. Then the base is disposed and the service references are dropped.
+		If disposing AndAlso Not (_header Is Nothing) Then
+			_header.Dispose()
+			_header = Nothing
+		End If
 		MyBase.Dispose(disposing)
 		If disposing Then
 			DisposeLookups()
-
-			If Not (_header Is Nothing) Then
-				_header.Dispose()
-				_header = Nothing
-			End If
 		End If
 	End Sub
 

@@ -77,6 +77,14 @@ Public NotInheritable Class TestShell
         server.Data.<SystemParameter>.Single(Function(p) p.@Name = name).@CharacterValue = value
     End Sub
 
+    Public Function FileItems() As IEnumerable(Of ToolStripItem)
+        Return Window.FileMenu.DropDownItems.Cast(Of ToolStripItem)()
+    End Function
+
+    Public Function ToolbarItems() As IEnumerable(Of ToolStripItem)
+        Return Window.Toolbar.Items.Cast(Of ToolStripItem)()
+    End Function
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Window.Dispose()
     End Sub
@@ -119,6 +127,11 @@ Public Class ScreenTopics
     <EventSubscription("NodeAutoReconFiles")>
     Public Sub OnAutoReconFiles(sender As Object, e As EventArgs)
         Record("NodeAutoReconFiles", e)
+    End Sub
+
+    <EventSubscription("ShowVMDocumentScan")>
+    Public Sub OnDocumentScan(sender As Object, e As EventArgs)
+        Received.Add("ShowVMDocumentScan")
     End Sub
 
     <EventSubscription("CloseYourView")>

@@ -56,6 +56,22 @@ Public Class PrintoutTests
     End Sub
 
     <Fact>
+    Public Sub AReportErrorIsShownToTheUser()
+        Using shell As New TestShell()
+            OpenVendorScreen(shell, Vendor1)
+            Directory.CreateDirectory(ReportWriter.ReportFile)
+            Try
+                Using answers As New UserAnswers("OK")
+                    shell.Window.PrintoutMenu.DropDownItems(0).PerformClick()
+                    Assert.StartsWith("Report error: ", answers.Seen.Single())
+                End Using
+            Finally
+                Directory.Delete(ReportWriter.ReportFile)
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TheEdfCommandSavesADirtyVendorBeforePrinting()
         Using shell As New TestShell()
             OpenVendorScreen(shell, Vendor1)

@@ -92,11 +92,25 @@ Public NotInheritable Class UserAnswers
             Dim buttons = dialog.Controls.OfType(Of Button)().ToList()
             Dim text = dialog.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(dialog)
             Seen.Add(String.Format("{0}: {1} [{2}]", dialog.Text, text, String.Join("/", buttons.Select(Function(b) b.Text))))
-            buttons.Single(Function(b) b.Text = _answers.Dequeue()).PerformClick()
+            Dim answer = _answers.Dequeue()
+            buttons.Single(Function(b) b.Text = answer).PerformClick()
         Next
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         _timer.Dispose()
     End Sub
+End Class
+
+''' <summary>Opens VAPresenter's default area code to the tests.</summary>
+Public Class TestAreaPresenter
+    Inherits VAPresenter(Of Object)
+
+    Public Function AreaCode() As String
+        Return GetDefaultAreaCode()
+    End Function
+End Class
+
+Public Class StatusItem
+    Public Property Status As String
 End Class

@@ -47,7 +47,7 @@ Public Class VendorDataModule
     Public Sub CreateNewVendor() Implements IVendorManagementDataModuleServices.CreateNewVendor
         _VendorRSR = Nothing
         _DataRSR = Nothing
-        _Vendor = New cVendor With {.ID = Guid.NewGuid(), .LA_ID = New Guid(_server.Clinic.@LA_ID), .isNew = True}
+        _Vendor = New cVendor With {.ID = Guid.NewGuid(), .LA_ID = New Guid(_server.Clinic.@LA_ID), .isNew = True, .IsCurrentlyHighRisk = "No"}
         _Data = New DataSet()
     End Sub
 
