@@ -70,12 +70,7 @@ Namespace Microsoft.Practices.CompositeUI.Commands
         ''' <summary>Gets the command of that name, creating it on first use.</summary>
         Default Public ReadOnly Property Item(name As String) As Command
             Get
-                Dim command As Command = Nothing
-                If Not _commands.TryGetValue(name, command) Then
-                    command = New Command()
-                    _commands.Add(name, command)
-                End If
-                Return command
+                Return GetOrAdd(_commands, name)
             End Get
         End Property
 

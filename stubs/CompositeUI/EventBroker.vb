@@ -82,12 +82,7 @@ Namespace Microsoft.Practices.CompositeUI.EventBroker
         ''' <summary>Gets the topic of that name, creating it on first use.</summary>
         Default Public ReadOnly Property Item(name As String) As EventTopic
             Get
-                Dim topic As EventTopic = Nothing
-                If Not _topics.TryGetValue(name, topic) Then
-                    topic = New EventTopic()
-                    _topics.Add(name, topic)
-                End If
-                Return topic
+                Return GetOrAdd(_topics, name)
             End Get
         End Property
 

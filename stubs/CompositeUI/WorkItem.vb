@@ -265,6 +265,18 @@ Namespace Microsoft.Practices.CompositeUI
         Inherits StateElement
     End Class
 
+    Friend Module Registry
+        ''' <summary>The item of that name, created on first use.</summary>
+        Friend Function GetOrAdd(Of T As New)(items As Dictionary(Of String, T), name As String) As T
+            Dim item As T = Nothing
+            If Not items.TryGetValue(name, item) Then
+                item = New T()
+                items.Add(name, item)
+            End If
+            Return item
+        End Function
+    End Module
+
     ''' <summary>Base of the classes that a module loader builds and loads.</summary>
     Public Class ModuleInit
         Public Overridable Sub Load()
