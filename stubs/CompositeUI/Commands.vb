@@ -5,7 +5,6 @@ Namespace Microsoft.Practices.CompositeUI.Commands
     Public Enum CommandStatus
         Enabled
         Disabled
-        Unavailable
     End Enum
 
     <AttributeUsage(AttributeTargets.Method, AllowMultiple:=True)>
@@ -24,7 +23,7 @@ Namespace Microsoft.Practices.CompositeUI.Commands
         Private ReadOnly _invokers As New List(Of ToolStripItem)
         Private _status As CommandStatus = CommandStatus.Enabled
 
-        ''' <summary>Bound items are enabled only while Enabled and hidden while Unavailable.</summary>
+        ''' <summary>Bound items are enabled only while the command is.</summary>
         Public Property Status As CommandStatus
             Get
                 Return _status
@@ -52,7 +51,6 @@ Namespace Microsoft.Practices.CompositeUI.Commands
 
         Private Sub ShowStatus(item As ToolStripItem)
             item.Enabled = _status = CommandStatus.Enabled
-            item.Visible = _status <> CommandStatus.Unavailable
         End Sub
 
         Friend Sub AddHandlerOf(target As Object, method As MethodInfo)

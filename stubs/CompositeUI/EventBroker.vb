@@ -5,10 +5,9 @@ Imports System.Threading
 
 Namespace Microsoft.Practices.CompositeUI.EventBroker
 
+    ''' <summary>Global: every subscriber of the work item tree receives the event.</summary>
     Public Enum PublicationScope
         [Global]
-        WorkItem
-        Descendants
     End Enum
 
     Public Enum ThreadOption
@@ -52,10 +51,7 @@ Namespace Microsoft.Practices.CompositeUI.EventBroker
 
         Public Sub Fire(sender As Object, e As EventArgs, workItem As WorkItem, scope As PublicationScope)
             For Each subscription In _subscriptions.ToArray()
-                If scope = PublicationScope.Global OrElse subscription.WorkItem Is workItem OrElse
-                   (scope = PublicationScope.Descendants AndAlso subscription.WorkItem.IsWithin(workItem)) Then
-                    subscription.Invoke(sender, e)
-                End If
+                subscription.Invoke(sender, e)
             Next
         End Sub
 
@@ -95,7 +91,7 @@ Namespace Microsoft.Practices.CompositeUI.EventBroker
             Next
             For Each method In item.GetType().GetMethods(BindingFlags.Public Or BindingFlags.Instance)
                 For Each attribute As EventSubscriptionAttribute In method.GetCustomAttributes(GetType(EventSubscriptionAttribute), True)
-                    Me(attribute.Topic).AddSubscription(New Subscription(item, method, attribute.Thread, workItem))
+                    Me(attribute.Topic).AddSubscription(New Subscription(item, method, attribute.Thread))
                 Next
             Next
         End Sub
@@ -146,15 +142,13 @@ Namespace Microsoft.Practices.CompositeUI.EventBroker
         Private ReadOnly _context As SynchronizationContext = SynchronizationContext.Current
         Private ReadOnly _threadId As Integer = Thread.CurrentThread.ManagedThreadId
 
-        Public Sub New(target As Object, method As MethodInfo, thread As ThreadOption, workItem As WorkItem)
+        Public Sub New(target As Object, method As MethodInfo, thread As ThreadOption)
             Me.Target = target
-            Me.WorkItem = workItem
             _method = method
             _thread = thread
         End Sub
 
         Public ReadOnly Property Target As Object
-        Public ReadOnly Property WorkItem As WorkItem
 
         Public Sub Invoke(sender As Object, e As EventArgs)
             Dim handler As SendOrPostCallback = Sub(state) CompositeUI.WorkItem.Invoke(_method, Target, {sender, e})

@@ -60,10 +60,6 @@ Namespace Microsoft.Practices.CompositeUI
         Protected Overridable Sub OnBuiltUp()
         End Sub
 
-        Friend Function IsWithin(ancestor As WorkItem) As Boolean
-            Return Me Is ancestor OrElse (_parent IsNot Nothing AndAlso _parent.IsWithin(ancestor))
-        End Function
-
 #Region "Builder"
 
         ''' <summary>
@@ -150,10 +146,6 @@ Namespace Microsoft.Practices.CompositeUI
         Public Sub Remove(item As T)
             If _items.Remove(item) Then _owner.TearDown(item)
         End Sub
-
-        Public Function Contains(item As T) As Boolean
-            Return _items.Contains(item)
-        End Function
 
         Public Function GetEnumerator() As IEnumerator(Of T) Implements IEnumerable(Of T).GetEnumerator
             Return _items.ToList().GetEnumerator()
