@@ -45,8 +45,8 @@ Public Class PrintoutTests
     End Sub
 
     <Fact>
-    Public Sub AVendorWithoutSalesOrContactsPrintsThemEmpty()
-        Using shell As New TestShell()
+    Public Sub AVendorWithoutSalesContactsOrPhysicalAddressPrintsThemEmpty()
+        Using shell As New TestShell(Sub(server) server.Data.<cVendor>(1).Elements().Where(Function(e) e.Name <> "cVendorStatus").Remove())
             OpenVendorScreen(shell, Vendor2)
             shell.Window.PrintoutMenu.DropDownItems(0).PerformClick()
             Assert.Contains("SalesInfo=", Report())
