@@ -39,10 +39,7 @@ Namespace Microsoft.Practices.CompositeUI.UIElements
 
         Default Public ReadOnly Property Item(name As String) As UIExtensionSite
             Get
-                Dim site As UIExtensionSite = Nothing
-                If _sites.TryGetValue(name, site) Then Return site
-                If _owner.Parent Is Nothing Then Throw New KeyNotFoundException("No UI extension site named " & name & ".")
-                Return _owner.Parent.UIExtensionSites(name)
+                Return Lookup(_sites, name, _owner, Function(parent) parent.UIExtensionSites(name))
             End Get
         End Property
     End Class

@@ -215,10 +215,7 @@ Namespace Microsoft.Practices.CompositeUI
 
         Default Public ReadOnly Property Item(name As String) As SmartParts.IWorkspace
             Get
-                Dim workspace As SmartParts.IWorkspace = Nothing
-                If _workspaces.TryGetValue(name, workspace) Then Return workspace
-                If _owner.Parent Is Nothing Then Throw New KeyNotFoundException("No workspace named " & name & ".")
-                Return _owner.Parent.Workspaces(name)
+                Return Lookup(_workspaces, name, _owner, Function(parent) parent.Workspaces(name))
             End Get
         End Property
 
@@ -266,6 +263,14 @@ Namespace Microsoft.Practices.CompositeUI
                 items.Add(name, item)
             End If
             Return item
+        End Function
+
+        ''' <summary>The item of that name in this work item, else the one its parent finds.</summary>
+        Friend Function Lookup(Of T)(items As Dictionary(Of String, T), name As String, owner As WorkItem, inParent As Func(Of WorkItem, T)) As T
+            Dim item As T = Nothing
+            If items.TryGetValue(name, item) Then Return item
+            If owner.Parent Is Nothing Then Throw New KeyNotFoundException("Nothing is registered as " & name & ".")
+            Return inParent(owner.Parent)
         End Function
     End Module
 
