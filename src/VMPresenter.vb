@@ -928,12 +928,11 @@ Partial Public MustInherit Class VMPresenter(Of tview)
 
 		If HasValidContext() Then
 			If DataService.Vendor IsNot Nothing Then
-				' When both records are loaded, the RSR check overwrites the vendor result, so
-				' only the RSR dirty state is returned.
+				' When both records are loaded, either one's unsaved changes count.
 				changed = DataService.Vendor.CheckIfSaveNeeded
 			End If
 			If DataService.VendorRSR IsNot Nothing Then
-				changed = DataService.VendorRSR.CheckIfSaveNeeded
+				changed = changed OrElse DataService.VendorRSR.CheckIfSaveNeeded
 			End If
 
 		End If

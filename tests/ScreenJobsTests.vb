@@ -113,6 +113,15 @@ Public Class ScreenJobsTests
                 Assert.True(shell.Choose("nodeVendorSearch"))
             End Using
             Assert.Equal("Renamed", shell.Server.Data.<cVendor>.First().@StoreName)
+
+            ' With the RSR record loaded beside the vendor, the vendor's changes still count.
+            shell.ClickVendor(Vendor1, "nodeVendorDemographics", True)
+            TestScreen.Open(shell)
+            shell.DataModule.GetVendorRSR(New Guid(Vendor1), #1/1/2026#, Date.Today.AddDays(1))
+            shell.DataModule.Vendor.CheckIfSaveNeeded = True
+            Using answers As New UserAnswers("Cancel")
+                Assert.False(shell.Choose("nodeVendorSearch"))
+            End Using
         End Using
     End Sub
 
