@@ -736,14 +736,14 @@ Public MustInherit Class BasePresenter(Of TView)
         Dim statusProperty As PropertyInfo = Nothing
         Dim pi As PropertyInfo
         For Each pi In GetType(ItemType).GetProperties(BindingFlags.Instance Or BindingFlags.Public)
-            ' The property name is matched ignoring case. An item whose status is "D" is not
-            ' selected again.
+            ' The property name is matched ignoring case. An item whose status is "D", or no
+            ' item, is not selected again.
             If (pi.Name.ToUpperInvariant().Equals("STATUS")) Then
                 statusProperty = pi
                 Exit For
             End If
         Next
-        If (statusProperty IsNot Nothing AndAlso statusProperty.GetValue(cbm, Nothing) IsNot Nothing AndAlso statusProperty.GetValue(cbm, Nothing).ToString() <> "D") Then
+        If (statusProperty IsNot Nothing AndAlso cbm IsNot Nothing AndAlso statusProperty.GetValue(cbm, Nothing) IsNot Nothing AndAlso statusProperty.GetValue(cbm, Nothing).ToString() <> "D") Then
             cbo.SelectedItem = cbm
         Else
             cbo.SelectedItem = 0

@@ -136,6 +136,12 @@ Public Class PresenterServicesTests
             combo.SelectedItem = active
             p.OnShowGridCboColumn(combo, New ClientList(Of StatusItem) From {New StatusItem(), active})
             Assert.Same(active, combo.SelectedItem)
+            ' A combo box with nothing selected is rebound too.
+            Dim unselected As New ComboBox()
+            screen.Controls.Add(unselected)
+            Dim statuses As New ClientList(Of StatusItem) From {active}
+            p.OnShowGridCboColumn(unselected, statuses)
+            Assert.Same(statuses, unselected.DataSource)
         End Using
     End Sub
 
