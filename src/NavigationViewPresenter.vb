@@ -396,116 +396,119 @@ Public Event LoadViolationSummary As EventHandler(Of EventArgs)
         DataService.UnitName = unitName
         ' A node name that matches no case raises nothing. The unit name is still recorded and the
         ' mouse is still locked and unlocked.
-        Select Case nodeName
-            Case "nodeApplicationDetails"
-                RaiseEvent LoadApplicationDetails(Me, _loadEventArgs)
-            Case "nodeApplicationLimitingCriteria"
-                RaiseEvent LoadApplicationLimitingCriteria(Me, _loadEventArgs)
-            Case "nodeApplicationMilestones"
-                RaiseEvent LoadApplicationMilestones(Me, _loadEventArgs)
-            Case "nodeApplicationSelectionCriteria"
-                RaiseEvent LoadApplicationSelectionCriteria(Me, _loadEventArgs)
-            Case "nodeChainContacts"
-                RaiseEvent LoadChainContacts(Me, _loadEventArgs)
-            Case "nodeChainInformation"
-                RaiseEvent LoadChainInformation(Me, _loadEventArgs)
-            Case "nodeChainLists"
-                RaiseEvent LoadChainVendorList(Me, _loadEventArgs)
-            Case "nodeComplianceActivity"
-                RaiseEvent LoadComplianceActivity(Me, _loadEventArgs)
-            Case "nodeEducationalBuy"
-                RaiseEvent LoadEducationalBuy(Me, _loadEventArgs)
-            Case "nodeEventsSummary"
-                RaiseEvent LoadEventsSummary(Me, _loadEventArgs)
-            Case "nodeFIDetail"
-                RaiseEvent LoadFIDetail(Me, _loadEventArgs)
-            Case "nodeInventoryAudit"
-                RaiseEvent LoadInventoryAudit(Me, _loadEventArgs)
-            Case "nodeAppealLog"
-                RaiseEvent LoadInvestigationAppealLog(Me, _loadEventArgs)
-            Case "nodeInvestigationDetails"
-                RaiseEvent LoadInvestigationDetails(Me, _loadEventArgs)
-            Case "nodeFeedback"
-                RaiseEvent LoadOversightFeedback(Me, _loadEventArgs)
-            Case "nodeOwnerLists"
-                RaiseEvent LoadOwnerChildLists(Me, _loadEventArgs)
-            Case "nodeOwnerContacts"
-                RaiseEvent LoadOwnerContacts(Me, _loadEventArgs)
-            Case "nodeOwnerInformation"
-                RaiseEvent LoadOwnerInformation(Me, _loadEventArgs)
-            Case "nodePeerGroup"
-                RaiseEvent LoadPeerGroup(Me, _loadEventArgs)
-            Case "nodeRecordSurvey"
-                RaiseEvent LoadRecordSurvey(Me, _loadEventArgs)
-            Case "nodeReissueFItoVendor"
-                RaiseEvent LoadReissueFItoVendor(Me, _loadEventArgs)
-            Case "nodeRisks"
-                RaiseEvent LoadRisks(Me, _loadEventArgs)
-            Case "nodeRoutineMonitoring"
-                RaiseEvent LoadRoutineMonitoring(Me, _loadEventArgs)
-            Case "nodeSetupSurvey"
-                RaiseEvent LoadSetupSurvey(Me, _loadEventArgs)
-            Case "nodeSurveyList"
-                RaiseEvent LoadSurveyList(Me, _loadEventArgs)
-            Case "nodeSurveyResults"
-                RaiseEvent LoadSurveyResults(Me, _loadEventArgs)
-            Case "nodeVendorDateAlerts"
-                RaiseEvent LoadVendorDateAlerts(Me, _loadEventArgs)
-            Case "nodeCollections"
-                RaiseEvent LoadVendorCollections(Me, _loadEventArgs)
-            Case "nodeVendorDemographics"
-                RaiseEvent LoadVendorDemographics(Me, _loadEventArgs)
-            Case "nodeVendorGroupTraining"
-                RaiseEvent LoadVendorGroupTraining(Me, _loadEventArgs)
-            Case "nodeVendorNew"
-                ' Create the new vendor now.  Create it here in the NavigationView
-                ' Presenter because this event should be more of a response
-                ' to an OnVendorChanged event than "LoadVendorDemographic".
-                DataService.CreateNewVendor()
-                ' Because no events are firing when a new vendor is created
-                ' the Vendor WorkItem isn't getting initialized yet.
-                RaiseEvent LoadVendorDemographics(Me, _loadEventArgs)
-            Case "nodeVendorLog"
-                RaiseEvent LoadVendorLog(Me, _loadEventArgs)
-            Case "nodeOperations"
-                RaiseEvent LoadVendorOperations(Me, _loadEventArgs)
-            Case "nodeVendorSearch"
-                RaiseEvent LoadVendorSearch(Me, _loadEventArgs)
-            Case "nodeVendorList"
-                RaiseEvent LoadVendorList(Me, _loadEventArgs)
-            Case "nodeSales"
-                RaiseEvent LoadVendorSales(Me, _loadEventArgs)
-            Case "nodeStatusDetails"
-                RaiseEvent LoadVendorStatus(Me, _loadEventArgs)
-            Case "nodeStatusAppealLog"
-                RaiseEvent LoadVendorStatusAppealLog(Me, _loadEventArgs)
-            Case "nodeVendorTraining"
-                RaiseEvent LoadVendorTraining(Me, _loadEventArgs)
-            Case "nodeVendorsWholesalers"
-                RaiseEvent LoadVendorWholesalers(Me, _loadEventArgs)
-            Case "nodeViolationSummary"
-                RaiseEvent LoadViolationSummary(Me, _loadEventArgs)
-            Case "nodeWholesalerContacts"
-                RaiseEvent LoadWholesalerContacts(Me, _loadEventArgs)
-            Case "nodeWholesalerInformation"
-                RaiseEvent LoadWholesalerInformation(Me, _loadEventArgs)
-            Case "nodeWholesalerLists"
-                RaiseEvent LoadWholesalerVendorList(Me, _loadEventArgs)
-            Case "NodeAdjustments"
-                RaiseEvent LoadAdjustments(Me, _loadEventArgs)
-            ' Two node names share one topic. Both nodeDailyActivity and NodeAutoReconFiles open
-            ' the AutoReconFiles screen.
-            Case "nodeDailyActivity", "NodeAutoReconFiles"
-                RaiseEvent LoadAutoReconFiles(Me, _loadEventArgs)
-            Case "NodeClaimErrors"
-                RaiseEvent LoadClaimErrors(Me, _loadEventArgs)
-            Case "NodeNoticeOfChange"
-                RaiseEvent LoadNoticeOfChange(Me, _loadEventArgs)
-        End Select
-        ' The args are cleared after each dispatch. This makes data from a VendorClick or
-        ' simulateNodeClick reach only the next LoadModules call and never a later one.
-        _loadEventArgs = Nothing
-        Me.UnLockMouse()
+        Try
+            Select Case nodeName
+                Case "nodeApplicationDetails"
+                    RaiseEvent LoadApplicationDetails(Me, _loadEventArgs)
+                Case "nodeApplicationLimitingCriteria"
+                    RaiseEvent LoadApplicationLimitingCriteria(Me, _loadEventArgs)
+                Case "nodeApplicationMilestones"
+                    RaiseEvent LoadApplicationMilestones(Me, _loadEventArgs)
+                Case "nodeApplicationSelectionCriteria"
+                    RaiseEvent LoadApplicationSelectionCriteria(Me, _loadEventArgs)
+                Case "nodeChainContacts"
+                    RaiseEvent LoadChainContacts(Me, _loadEventArgs)
+                Case "nodeChainInformation"
+                    RaiseEvent LoadChainInformation(Me, _loadEventArgs)
+                Case "nodeChainLists"
+                    RaiseEvent LoadChainVendorList(Me, _loadEventArgs)
+                Case "nodeComplianceActivity"
+                    RaiseEvent LoadComplianceActivity(Me, _loadEventArgs)
+                Case "nodeEducationalBuy"
+                    RaiseEvent LoadEducationalBuy(Me, _loadEventArgs)
+                Case "nodeEventsSummary"
+                    RaiseEvent LoadEventsSummary(Me, _loadEventArgs)
+                Case "nodeFIDetail"
+                    RaiseEvent LoadFIDetail(Me, _loadEventArgs)
+                Case "nodeInventoryAudit"
+                    RaiseEvent LoadInventoryAudit(Me, _loadEventArgs)
+                Case "nodeAppealLog"
+                    RaiseEvent LoadInvestigationAppealLog(Me, _loadEventArgs)
+                Case "nodeInvestigationDetails"
+                    RaiseEvent LoadInvestigationDetails(Me, _loadEventArgs)
+                Case "nodeFeedback"
+                    RaiseEvent LoadOversightFeedback(Me, _loadEventArgs)
+                Case "nodeOwnerLists"
+                    RaiseEvent LoadOwnerChildLists(Me, _loadEventArgs)
+                Case "nodeOwnerContacts"
+                    RaiseEvent LoadOwnerContacts(Me, _loadEventArgs)
+                Case "nodeOwnerInformation"
+                    RaiseEvent LoadOwnerInformation(Me, _loadEventArgs)
+                Case "nodePeerGroup"
+                    RaiseEvent LoadPeerGroup(Me, _loadEventArgs)
+                Case "nodeRecordSurvey"
+                    RaiseEvent LoadRecordSurvey(Me, _loadEventArgs)
+                Case "nodeReissueFItoVendor"
+                    RaiseEvent LoadReissueFItoVendor(Me, _loadEventArgs)
+                Case "nodeRisks"
+                    RaiseEvent LoadRisks(Me, _loadEventArgs)
+                Case "nodeRoutineMonitoring"
+                    RaiseEvent LoadRoutineMonitoring(Me, _loadEventArgs)
+                Case "nodeSetupSurvey"
+                    RaiseEvent LoadSetupSurvey(Me, _loadEventArgs)
+                Case "nodeSurveyList"
+                    RaiseEvent LoadSurveyList(Me, _loadEventArgs)
+                Case "nodeSurveyResults"
+                    RaiseEvent LoadSurveyResults(Me, _loadEventArgs)
+                Case "nodeVendorDateAlerts"
+                    RaiseEvent LoadVendorDateAlerts(Me, _loadEventArgs)
+                Case "nodeCollections"
+                    RaiseEvent LoadVendorCollections(Me, _loadEventArgs)
+                Case "nodeVendorDemographics"
+                    RaiseEvent LoadVendorDemographics(Me, _loadEventArgs)
+                Case "nodeVendorGroupTraining"
+                    RaiseEvent LoadVendorGroupTraining(Me, _loadEventArgs)
+                Case "nodeVendorNew"
+                    ' Create the new vendor now.  Create it here in the NavigationView
+                    ' Presenter because this event should be more of a response
+                    ' to an OnVendorChanged event than "LoadVendorDemographic".
+                    DataService.CreateNewVendor()
+                    ' Because no events are firing when a new vendor is created
+                    ' the Vendor WorkItem isn't getting initialized yet.
+                    RaiseEvent LoadVendorDemographics(Me, _loadEventArgs)
+                Case "nodeVendorLog"
+                    RaiseEvent LoadVendorLog(Me, _loadEventArgs)
+                Case "nodeOperations"
+                    RaiseEvent LoadVendorOperations(Me, _loadEventArgs)
+                Case "nodeVendorSearch"
+                    RaiseEvent LoadVendorSearch(Me, _loadEventArgs)
+                Case "nodeVendorList"
+                    RaiseEvent LoadVendorList(Me, _loadEventArgs)
+                Case "nodeSales"
+                    RaiseEvent LoadVendorSales(Me, _loadEventArgs)
+                Case "nodeStatusDetails"
+                    RaiseEvent LoadVendorStatus(Me, _loadEventArgs)
+                Case "nodeStatusAppealLog"
+                    RaiseEvent LoadVendorStatusAppealLog(Me, _loadEventArgs)
+                Case "nodeVendorTraining"
+                    RaiseEvent LoadVendorTraining(Me, _loadEventArgs)
+                Case "nodeVendorsWholesalers"
+                    RaiseEvent LoadVendorWholesalers(Me, _loadEventArgs)
+                Case "nodeViolationSummary"
+                    RaiseEvent LoadViolationSummary(Me, _loadEventArgs)
+                Case "nodeWholesalerContacts"
+                    RaiseEvent LoadWholesalerContacts(Me, _loadEventArgs)
+                Case "nodeWholesalerInformation"
+                    RaiseEvent LoadWholesalerInformation(Me, _loadEventArgs)
+                Case "nodeWholesalerLists"
+                    RaiseEvent LoadWholesalerVendorList(Me, _loadEventArgs)
+                Case "NodeAdjustments"
+                    RaiseEvent LoadAdjustments(Me, _loadEventArgs)
+                ' Two node names share one topic. Both nodeDailyActivity and NodeAutoReconFiles open
+                ' the AutoReconFiles screen.
+                Case "nodeDailyActivity", "NodeAutoReconFiles"
+                    RaiseEvent LoadAutoReconFiles(Me, _loadEventArgs)
+                Case "NodeClaimErrors"
+                    RaiseEvent LoadClaimErrors(Me, _loadEventArgs)
+                Case "NodeNoticeOfChange"
+                    RaiseEvent LoadNoticeOfChange(Me, _loadEventArgs)
+            End Select
+        Finally
+            ' The args are cleared after each dispatch. This makes data from a VendorClick or
+            ' simulateNodeClick reach only the next LoadModules call and never a later one.
+            _loadEventArgs = Nothing
+            Me.UnLockMouse()
+        End Try
     End Sub
 
     ''' <summary>
