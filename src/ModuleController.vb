@@ -21,15 +21,19 @@ Public Class ModuleController
 
     ''' <summary>
     ''' Runs on the UI thread because it creates and prints a control; each request builds a
-    ''' fresh summary and removes it from SmartParts once printing returns.
+    ''' fresh summary, and removes and disposes it once printing returns or fails.
     ''' </summary>
     <EventSubscription(EventTopicNames.VendorDemographicsSummaryPrint, Thread:=ThreadOption.UserInterface)>
     Public Sub VendorDemographicsSummaryPrint(sender As Object, e As EventArgs)
 
         Dim view As IVMDemographicsSummary
         view = WorkItem.SmartParts.AddNew(Of VMDemographicsSummary)()
-        view.OnPrintClick()
-        WorkItem.SmartParts.Remove(view)
+        Try
+            view.OnPrintClick()
+        Finally
+            WorkItem.SmartParts.Remove(view)
+            CType(view, IDisposable).Dispose()
+        End Try
 
     End Sub
 
