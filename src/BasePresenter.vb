@@ -726,7 +726,7 @@ Public MustInherit Class BasePresenter(Of TView)
 
 #End Region
 
-#Region "TMSIS 1.4 -- Manage vendor list"
+#Region "Manage vendor list"
     Public Sub OnShowGridCboColumn(Of ItemType)(ByVal columnControl As Control, ByVal list As ClientList(Of ItemType))
         Dim cbo As ComboBox = CType(columnControl, ComboBox)
         ' The selected item is read before DataSource is replaced, because rebinding changes

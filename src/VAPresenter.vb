@@ -30,7 +30,7 @@ Public MustInherit Class VAPresenter(Of TView)
             If _defaultAreaCode.CharacterValue Is Nothing Then
                 _defaultAreaCode.CharacterValue = String.Empty
             Else
-                'defect 2688 - trim blanks
+                'trim blanks
                 _defaultAreaCode.CharacterValue = _defaultAreaCode.CharacterValue.Trim()
             End If
         End If

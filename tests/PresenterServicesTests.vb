@@ -4,7 +4,7 @@ Imports TALMEBEX.Infrastructure.Interface
 Imports TALMEBEX.Infrastructure.Interface.BusinessEntities
 Imports TALMEBEX.SecurityController.Interface.Services
 
-''' <summary>Jobs 11 and 12: the lookups and helpers that screens get from their base presenters.</summary>
+''' <summary>The lookups and helpers that screens get from their base presenters.</summary>
 Public Class PresenterServicesTests
 
     Private Shared ReadOnly Dairy As New Guid("fc000000-0000-4000-8000-000000000001")

@@ -1,7 +1,7 @@
 Imports System.IO
 Imports TALMEBEX.Shell
 
-''' <summary>Job 8: the Vendor Demographics Summary printout.</summary>
+''' <summary>The Vendor Demographics Summary printout.</summary>
 Public Class PrintoutTests
 
     Private Const Vendor1 As String = "0e000000-0000-4000-8000-000000000101"

@@ -1,8 +1,8 @@
 Imports Microsoft.Practices.EnterpriseLibrary.Validation
 Imports TALMEBEX.Infrastructure.Interface
 
-''' <summary>Jobs 9 and 10: the chrome, commands and save/close protocol of a VMPresenter screen.</summary>
-Public Class ScreenJobsTests
+''' <summary>The chrome, commands and save/close protocol of a VMPresenter screen.</summary>
+Public Class ScreenTests
 
     Private Const Vendor1 As String = "0e000000-0000-4000-8000-000000000101"
 

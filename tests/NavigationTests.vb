@@ -1,7 +1,7 @@
 Imports TALMEBEX.Infrastructure.Interface
 
-''' <summary>Jobs 3 to 7: pruning, node selection, New Vendor, the vendor topics and Change Clinic.</summary>
-Public Class NavigationJobsTests
+''' <summary>Pruning, node selection, New Vendor, the vendor topics and Change Clinic.</summary>
+Public Class NavigationTests
 
     Private Const Vendor1 As String = "0e000000-0000-4000-8000-000000000101"
     Private Const Vendor2 As String = "0e000000-0000-4000-8000-000000000202"

@@ -1,8 +1,8 @@
 Imports Microsoft.Practices.CompositeUI.Services
 Imports TALMEBEX.Shell
 
-''' <summary>Jobs 1 and 2: the shell loads the module, and the entry opens Vendor Management.</summary>
-Public Class ShellJobsTests
+''' <summary>The shell loads the module, and the entry opens Vendor Management.</summary>
+Public Class ShellTests
 
     Private Const Vendor1 As String = "0e000000-0000-4000-8000-000000000101"
 
