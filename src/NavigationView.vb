@@ -9,7 +9,7 @@ Partial Public Class NavigationView
     Implements INavigationView
 
     Private _currentScreenNode As String = String.Empty
-    Private _extMine As New WICExtender()
+    Private _wicExtender As New WICExtender()
     Private _loadScreen As Boolean = False
     Private _presenter As NavigationViewPresenter = Nothing
     Private _selectingNode As TreeNode
@@ -94,24 +94,24 @@ Partial Public Class NavigationView
         Next
 
         'disable add vendor node if there is no access to add vendor(New Vendor and Demographics)
-        Dim node1 As TreeNode = GetNode(tvwVMMenu.Nodes, "New Vendor")
+        Dim newVendorNode As TreeNode = GetNode(tvwVMMenu.Nodes, "New Vendor")
         Dim hasAccesstoVendor As Boolean = False
-        If Not node1 Is Nothing Then
+        If Not newVendorNode Is Nothing Then
             If Not _presenter Is Nothing Then
                 ' Adding a vendor needs update access to Demographics, not just the read access
                 ' the first pass checked.
                 hasAccesstoVendor = _presenter.GetUpdateAccessToUnit("Demographics")
             End If
-            _extMine.SetNoAccess(node1, Not hasAccesstoVendor)
+            _wicExtender.SetNoAccess(newVendorNode, Not hasAccesstoVendor)
         End If
 
         'No need to disable or enabled search and active vendor node, search screen will disable them.
         Dim searchNode As TreeNode = GetNode(tvwVMMenu.Nodes, "Search")
         ' Search and Active Vendor List have no tag, so the pass above always marks them no
         ' access. These two lines undo that.
-        _extMine.SetNoAccess(searchNode, False)
+        _wicExtender.SetNoAccess(searchNode, False)
         Dim activeVendorListNode As TreeNode = GetNode(tvwVMMenu.Nodes, "Active Vendor List")
-        _extMine.SetNoAccess(activeVendorListNode, False)
+        _wicExtender.SetNoAccess(activeVendorListNode, False)
 
     End Sub
 
@@ -159,10 +159,6 @@ Partial Public Class NavigationView
     End Sub
 
     Private Sub OnBeforeSelectNode(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewCancelEventArgs) Handles tvwVMMenu.BeforeSelect
-        Dim isSameNode As Boolean = e.Node.Name.Equals(_currentScreenNode)
-        Dim isDisabled As Boolean = e.Node.ForeColor.Equals(Color.Gray)
-        Dim isScreenNode As Boolean = EventTopicNames.Screens.NodeIsScreen(e.Node.Name)
-
         _loadScreen = False
         Select Case True
             ' Section nodes hold no screen. Refusing them still lets them expand and collapse.
@@ -173,7 +169,7 @@ Partial Public Class NavigationView
                 e.Node.Name = "nodeSummaries", e.Node.Name = "nodeStatus", e.Node.Name = "nodeRSR"
                 'Vendors node is a root node, cannot selected.
                 e.Cancel = True
-            Case _extMine.GetNoAccess(e.Node) OrElse _extMine.GetDisabled(e.Node)
+            Case _wicExtender.GetNoAccess(e.Node) OrElse _wicExtender.GetDisabled(e.Node)
                 'Node is disabled, cancel it
                 e.Cancel = True
             ' Only one selection may be in flight, and _selectingNode is cleared at the end of
@@ -189,7 +185,7 @@ Partial Public Class NavigationView
                     _selectingNode = e.Node
                 Else
                     'Nav to the same screen, Remove next unit of work entry in the Root Work Item state
-                    DirectCast(_presenter.WorkItem.RootWorkItem.State, Microsoft.Practices.CompositeUI.StateElement).Remove("NextUnitOfWork")
+                    _presenter.WorkItem.RootWorkItem.State.Remove("NextUnitOfWork")
                 End If
             ' Reached when a selection is already in flight or a process is on.
             Case Else
@@ -219,10 +215,10 @@ Partial Public Class NavigationView
             If Not fbNode Is Nothing Then
                 fbNode.Remove()
             End If
-            Dim eot As Boolean? = _presenter.IsOnlineEBT()
+            Dim onlineEbt As Boolean? = _presenter.IsOnlineEBT()
             ' A Nothing result counts as not online, so daily activity is removed and auto recon
             ' files are kept.
-            If eot.HasValue AndAlso eot.Value Then 'online EBT won't have RSR so Food Benefit Reports need to take these node off
+            If onlineEbt.HasValue AndAlso onlineEbt.Value Then 'online EBT won't have RSR so Food Benefit Reports need to take these node off
                 fbNode = tvwVMMenu.Nodes.Find("NodeAutoReconFiles", True)(0)
                 If Not fbNode Is Nothing Then
                     fbNode.Remove()
@@ -299,12 +295,12 @@ Partial Public Class NavigationView
                 ' Without an RSR record every RSR node is disabled, tagged or not. With a record,
                 ' access is checked against that record's LA_ID.
                 If (_presenter.DataService.VendorRSR Is Nothing) Then
-                    _extMine.SetDisabled(node, True)
+                    _wicExtender.SetDisabled(node, True)
                     Exit Sub
                 End If
                 If Not node.Tag Is Nothing Then
                     HasAccess = _presenter.GetAccessToUnit(CStr(node.Tag), _presenter.DataService.VendorRSR.LA_ID)
-                    _extMine.SetDisabled(node, Not HasAccess)
+                    _wicExtender.SetDisabled(node, Not HasAccess)
                 End If
             Case "Vendors"
                 If Not _presenter.DataService.Vendor Is Nothing Then
@@ -317,10 +313,10 @@ Partial Public Class NavigationView
                 ' Otherwise only tagged nodes change, by access for the vendor's LA_ID, and
                 ' untagged nodes keep their state.
                 If _presenter.DataService.Vendor Is Nothing OrElse vendorIsNew Then
-                    _extMine.SetDisabled(node, True)
+                    _wicExtender.SetDisabled(node, True)
                 Else
                     If Not node.Tag Is Nothing Then
-                        _extMine.SetDisabled(node, Not HasAccess)
+                        _wicExtender.SetDisabled(node, Not HasAccess)
                     End If
                 End If
         End Select
@@ -334,9 +330,6 @@ Partial Public Class NavigationView
             PrepareNodesByVendor(node.Nodes)
             PrepareNodeByVendor(node)
         Next
-        Dim demog As Boolean = _presenter.GetAccessToUnit("Demographics")
-
-        Return
     End Sub
 
     ''' <summary>
@@ -356,7 +349,7 @@ Partial Public Class NavigationView
         ElseIf Not node.Tag Is Nothing AndAlso Not _presenter Is Nothing Then
             haveAccess = _presenter.GetAccessToUnit(node.Tag.ToString())
         End If
-        _extMine.SetNoAccess(node, Not haveAccess)
+        _wicExtender.SetNoAccess(node, Not haveAccess)
         Return haveAccess
     End Function
     Public Sub SetNavigation() Implements INavigationView.SetNavigation
@@ -417,8 +410,8 @@ Partial Public Class NavigationView
     ''' </summary>
     Public Function GetRSRPermission(ByVal laId As System.Guid) As String Implements INavigationView.GetRSRPermission
         Dim permission As String = String.Empty
-        Dim nodes As TreeNode = tvwVMMenu.Nodes.Find("nodeRSR", True)(0)
-        For Each node As TreeNode In nodes.Nodes
+        Dim rsrNode As TreeNode = tvwVMMenu.Nodes.Find("nodeRSR", True)(0)
+        For Each node As TreeNode In rsrNode.Nodes
             If _presenter.GetAccess(CStr(node.Tag), laId) Then
                 permission = node.Name
                 Exit For

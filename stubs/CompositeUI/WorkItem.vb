@@ -231,7 +231,7 @@ Namespace Microsoft.Practices.CompositeUI
     End Class
 
     ''' <summary>Values by key; keys are compared without case.</summary>
-    Public Class StateElement
+    Public Class State
         Private ReadOnly _values As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
 
         Default Public Property Item(key As String) As Object
@@ -248,10 +248,6 @@ Namespace Microsoft.Practices.CompositeUI
         Public Sub Remove(key As String)
             _values.Remove(key)
         End Sub
-    End Class
-
-    Public Class State
-        Inherits StateElement
     End Class
 
     Friend Module Registry
