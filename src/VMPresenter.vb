@@ -163,9 +163,7 @@ Partial Public MustInherit Class VMPresenter(Of tview)
 	End Function
 
 	Public Function GetCodeDescription(ByVal codeType As Integer, ByVal codeValue As String) As String
-		Dim description As String = String.Empty
-		description = _codeService.GetCodeDescription(codeType, codeValue)
-		Return description
+		Return _codeService.GetCodeDescription(codeType, codeValue)
 	End Function
 
 	''' <summary>
@@ -181,9 +179,7 @@ Partial Public MustInherit Class VMPresenter(Of tview)
        Public Function GetFoodContainers(ByVal activeonly As Boolean, ByVal withBlank As Boolean) As ClientList(Of cProdContainerReadOnly)
 
            'get containers with detail product
-           Dim responsedata As New ClientList(Of cProdContainerReadOnly)
-
-           responsedata = _foodRuleService.GetContainersWithDetailproduct(activeonly, withBlank)
+           Dim responsedata As ClientList(Of cProdContainerReadOnly) = _foodRuleService.GetContainersWithDetailproduct(activeonly, withBlank)
            ' Containers come back sorted ascending on FIDc.
            responsedata.SortList("FIDc", ListSortDirection.Ascending)
            Return responsedata
@@ -421,12 +417,12 @@ Partial Public MustInherit Class VMPresenter(Of tview)
 	Public Function GetVendorViolation(ByVal id As Guid) As cVendorViolationType
 		' Searches inactive violations as well, so older records still resolve. Returns
 		' Nothing when no ID matches.
-		Dim VFRlist As ClientList(Of cVendorViolationType) = Me.VendorViolationList(False, False)
+		Dim violationList As ClientList(Of cVendorViolationType) = Me.VendorViolationList(False, False)
 
 		Dim parameter As New Hashtable
 		parameter.Add("ID", id)
 
-		Return VFRlist.FindFirstInTheList(parameter)
+		Return violationList.FindFirstInTheList(parameter)
 
 	End Function
 
@@ -558,10 +554,7 @@ Partial Public MustInherit Class VMPresenter(Of tview)
 
 
 	Public Function VendorHighRiskList(ByVal activeonly As Boolean, ByVal withBlank As Boolean) As ClientList(Of cVendorRiskType)
-		Dim vendorList As New ClientList(Of cVendorRiskType)
-
-		vendorList = _vendorService.GetVendorHighRisk(withBlank, activeonly)
-		Return vendorList
+		Return _vendorService.GetVendorHighRisk(withBlank, activeonly)
 	End Function
 
 	Public Function VendorInvestigationActivityCodes(ByVal activeOnly As Boolean, ByVal withBlank As Boolean) As ClientList(Of cCode)
@@ -818,13 +811,10 @@ Partial Public MustInherit Class VMPresenter(Of tview)
 	''' subscriber, the result stays the empty string.
 	''' </summary>
 	Protected Overridable Function GetRSRPermission(ByVal laID As Guid) As String
-		Dim mnrsrAccess As String = String.Empty
-
-		Dim vmArgs As New Infrastructure.Interface.EventArgs(Of Guid, String)(laID, mnrsrAccess)
+		Dim vmArgs As New Infrastructure.Interface.EventArgs(Of Guid, String)(laID, String.Empty)
 		RaiseEvent OnRSRPermissionRequested(Me, vmArgs)
-		mnrsrAccess = vmArgs.Second
 
-		Return mnrsrAccess
+		Return vmArgs.Second
 	End Function
 
 
@@ -979,18 +969,15 @@ Partial Public MustInherit Class VMPresenter(Of tview)
 
        <CommandHandler("Switch Data")> _
        Public Sub OnSwitchData(ByVal sender As Object, ByVal e As EventArgs)
-           ' isRSR is fixed True, so each branch only tests whether that dataset is loaded. An
-           ' RSR view switches to vendor demographics, and a vendor view switches to RSR. When
-           ' both are loaded, the RSR branch wins.
-           Dim isRSR As Boolean = True
-           If isRSR = (DataService.VendorRSR IsNot Nothing) Then
-               Dim vendorId As Guid = DataService.VendorRSR.ID
+           ' An RSR view switches to vendor demographics, and a vendor view switches to RSR.
+           ' When both are loaded, the RSR branch wins.
+           If DataService.VendorRSR IsNot Nothing Then
                DisplayStatusMessage("Loading Vendor ...", Cursors.WaitCursor)
                ' The status bar shows a wait cursor while the vendor loads, then returns to
                ' Ready.
                OnVendorClick("nodeVendorDemographics", True)
                DisplayStatusMessage("Ready", Cursors.Default)
-           ElseIf isRSR = (DataService.Vendor IsNot Nothing) Then
+           ElseIf DataService.Vendor IsNot Nothing Then
                Dim vendorID As Guid = DataService.Vendor.ID
 
                'set the vendor ID for the cases node
@@ -1003,19 +990,18 @@ Partial Public MustInherit Class VMPresenter(Of tview)
 
                'set the cases node start and end date fields 
                If isNew OrElse WorkItem.RootWorkItem.State("StartDate") Is Nothing Then
-                   Dim startDate As Date? = DataService.ARFCutoffDate
-                   WorkItem.RootWorkItem.State("StartDate") = startDate.Value.Date
+                   WorkItem.RootWorkItem.State("StartDate") = DataService.ARFCutoffDate.Value.Date
                End If
 
                If isNew OrElse WorkItem.RootWorkItem.State("EndDate") Is Nothing Then
-                   Dim currentDate As Date? = Date.Now
+                   Dim currentDate As Date = Date.Now
 
                    ' Pushes the current time to the last millisecond of today. For example,
                    ' 14:30:12.345 becomes 23:59:59.999 on the same date.
-                   currentDate = currentDate.Value.AddHours(23 - currentDate.Value.Hour)
-                   currentDate = currentDate.Value.AddMinutes(59 - currentDate.Value.Minute)
-                   currentDate = currentDate.Value.AddSeconds(59 - currentDate.Value.Second)
-                   currentDate = currentDate.Value.AddMilliseconds(999 - currentDate.Value.Millisecond)
+                   currentDate = currentDate.AddHours(23 - currentDate.Hour)
+                   currentDate = currentDate.AddMinutes(59 - currentDate.Minute)
+                   currentDate = currentDate.AddSeconds(59 - currentDate.Second)
+                   currentDate = currentDate.AddMilliseconds(999 - currentDate.Millisecond)
 
                    WorkItem.RootWorkItem.State("EndDate") = currentDate
                End If
@@ -1149,7 +1135,7 @@ Partial Public MustInherit Class VMPresenter(Of tview)
 		End If
 
 		If (DataService.Vendor.CheckIfSaveNeeded = False) Then
-			WorkItem.RootWorkItem.RootWorkItem.EventTopics("VendorDemographicsSummaryPrint").Fire(Me, New EventArgs, WorkItem.RootWorkItem, PublicationScope.Global)
+			WorkItem.RootWorkItem.EventTopics("VendorDemographicsSummaryPrint").Fire(Me, New EventArgs, WorkItem.RootWorkItem, PublicationScope.Global)
 		End If
 
 	End Sub
@@ -1158,10 +1144,7 @@ Partial Public MustInherit Class VMPresenter(Of tview)
 		Dim edfMenu As New ToolStripMenuItem
 		With edfMenu
 			.Name = "edf"
-			.ShortcutKeys = Keys.KeyCode Or Keys.Modifiers
-			' This replaces the previous ShortcutKeys assignment. The menu ends up with
-			' Ctrl+M.
-			.ShortcutKeys = CType(CType(Keys.M, Keys), System.Windows.Forms.Keys) Or CType(Keys.Control, System.Windows.Forms.Keys)
+			.ShortcutKeys = Keys.Control Or Keys.M
 			.Text = "Vendor Demographics Summary"
 		End With
 
