@@ -346,7 +346,7 @@ Public MustInherit Class BasePresenter(Of TView)
             errMsg.PublicErrorDc = String.Format(errMsg.PublicErrorDc, res.Parameters)
             'Just found out all the errors happens on client side form validation, 
             'it's not the error message engine called
-            If Not errMsg.MessageBoxType.HasValue OrElse errMsg.MessageBoxType.Value = 16 Then
+            If Not errMsg.MessageBoxType.HasValue OrElse errMsg.MessageBoxType.Value = MessageBoxIcon.Error Then
                 _strErrorMsg.AppendLine(errMsg.PublicErrorDc)
             End If
             cErrorMsgs.Add(errMsg)
@@ -500,9 +500,7 @@ Public MustInherit Class BasePresenter(Of TView)
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function GetAccessForVM(ByVal unitName As String) As IUnitAccess
-        Dim VAccess As IUnitAccess
-        VAccess = Me.SecurityService.GetUnitPermission("VM", unitName)
-        Return VAccess
+        Return Me.SecurityService.GetUnitPermission("VM", unitName)
     End Function
 
     Public Function GetExecutePermissionLevel(ByVal unitName As String) As Level
@@ -576,29 +574,26 @@ Public MustInherit Class BasePresenter(Of TView)
     ''' <returns></returns>
     ''' <remarks></remarks>
     Private Function GetNextFunctionalArea() As String
-        Dim nextFunAreaKey As String = "NextFunctionalArea"
         Dim nextFunctionalArea As String = String.Empty
         ' Here a missing State is tolerated. GetNextUnitOfWorkInRootWorkItem does not check
         ' for it.
-        If Not Me.WorkItem.RootWorkItem.State Is Nothing AndAlso Not Me.WorkItem.RootWorkItem.State(nextFunAreaKey) Is Nothing Then
-            nextFunctionalArea = Me.WorkItem.RootWorkItem.State(nextFunAreaKey).ToString()
+        If Not Me.WorkItem.RootWorkItem.State Is Nothing AndAlso Not Me.WorkItem.RootWorkItem.State([Constants].Presenter.NextFunctionalArea) Is Nothing Then
+            nextFunctionalArea = Me.WorkItem.RootWorkItem.State([Constants].Presenter.NextFunctionalArea).ToString()
         End If
         Return nextFunctionalArea
     End Function
 
     Protected Function GetNextUnitOfWorkInRootWorkItem() As String
-        Dim uOWKey As String = "NextUnitOfWork"
         Dim nextUOW As String = String.Empty
-        If Not Me.WorkItem.RootWorkItem.State(uOWKey) Is Nothing Then
-            nextUOW = Me.WorkItem.RootWorkItem.State(uOWKey).ToString()
+        If Not Me.WorkItem.RootWorkItem.State([Constants].Presenter.NextUnitOfWork) Is Nothing Then
+            nextUOW = Me.WorkItem.RootWorkItem.State([Constants].Presenter.NextUnitOfWork).ToString()
         End If
         Return nextUOW
     End Function
 
 
     Private Sub ClearNextFunctionalArea()
-        Dim nextFunAreaKey As String = "NextFunctionalArea"
-        Me.WorkItem.RootWorkItem.State.Remove(nextFunAreaKey)
+        Me.WorkItem.RootWorkItem.State.Remove([Constants].Presenter.NextFunctionalArea)
     End Sub
 
 
@@ -792,7 +787,7 @@ Public MustInherit Class BasePresenter(Of TView)
         If Not ValidateWicObject(Of ObjectType)(valResults, wicObject) Then
             ' isValidSoFar only turns False when the failing object is the current one. Once
             ' False, it stays False for the rest of the caller's sequence.
-            If isValidSoFar AndAlso CType(currentObject, Object) Is CType(wicObject, Object) Then
+            If isValidSoFar AndAlso currentObject Is wicObject Then
                 isValidSoFar = False
             End If
         End If
@@ -816,13 +811,13 @@ Public MustInherit Class BasePresenter(Of TView)
 #Region "To handle validate a wic object, specially for Non Grid control"
     'This function will call the WIC Validate function for each user actions when user changing the field is coming out.
     Private Function ValidateWicObject(Of ObjectType As cWICBusinessObject)(ByVal valResults As ValidationResults, ByVal wicObject As ObjectType) As Boolean
-        Dim validateTrans As ValidationResults = Nothing
+        Dim objectResults As ValidationResults = Nothing
         Dim isValid As Boolean = True
 
         If Not wicObject Is Nothing Then
-            validateTrans = Validation.Validate(Of ObjectType)(wicObject)
-            valResults.AddAllResults(validateTrans)
-            isValid = validateTrans.IsValid
+            objectResults = Validation.Validate(Of ObjectType)(wicObject)
+            valResults.AddAllResults(objectResults)
+            isValid = objectResults.IsValid
             If Not isValid Then
                 isValid = True
                 Dim errorManageService As IErrorMessageService = Me.WorkItem.Services.Get(Of IErrorMessageService)(True)
@@ -831,10 +826,10 @@ Public MustInherit Class BasePresenter(Of TView)
                 ' return False even when this object only has non-blocking ones.
                 For Each res As WICValidationResult In valResults
                     Dim errMsg As cErrorMessage = errorManageService.GetErrorMessage(Convert.ToInt32(res.Message))
-                    ' Only a message with no MessageBoxType or with type 16 counts as
+                    ' Only a message with no MessageBoxType or with the Error type counts as
                     ' blocking. The same rule is used in ConvertValidationResults, so both
                     ' must change together.
-                    If (Not errMsg.MessageBoxType.HasValue OrElse errMsg.MessageBoxType.Value = 16) Then
+                    If (Not errMsg.MessageBoxType.HasValue OrElse errMsg.MessageBoxType.Value = MessageBoxIcon.Error) Then
                         isValid = False
                         Exit For
                     End If

@@ -22,7 +22,7 @@ Namespace ErrorMessageController.Interface.Services
 End Namespace
 
 Namespace ErrorMessageController.Interface.BusinessEntities
-    ''' <summary>A message whose MessageBoxType is Nothing or 16 blocks the user.</summary>
+    ''' <summary>A message whose MessageBoxType is Nothing or MessageBoxIcon.Error (16) blocks the user.</summary>
     Public Class cErrorMessage
         Public Property PublicErrorDc As String
         Public Property MessageBoxType As Integer?
