@@ -40,7 +40,7 @@ Public Class VMDemographicsSummary
         parameters.Add("VendorID", CurrentVendor.ID)
         parameters.Add("VendorName", CurrentVendor.StoreName)
         parameters.Add("PhysicalAddress", _presenter.GetPhysicalAddress())
-        parameters.Add("MailingAddress", _presenter.GetmailingAddress())
+        parameters.Add("MailingAddress", _presenter.GetMailingAddress())
         parameters.Add("Location", _presenter.GetLocation())
         parameters.Add("County", _presenter.GetCounty())
         parameters.Add("VendorContact", _presenter.GetVendorContact())

@@ -62,8 +62,6 @@ For Each oVendorContact As cVendorContact In cVendor.cVendorContactList
 	End If
 Next
 End If
-
-Dim operationsList As Object = cVendor.cVendorOperationsList
 End Sub
 
 ''' <summary>
@@ -100,7 +98,7 @@ End If
 Return strCounty
 End Function
 
-Public Function GetmailingAddress() As String
+Public Function GetMailingAddress() As String
 Dim strMailingAddress As String = String.Empty
 
 If _mailingAddress IsNot Nothing Then
@@ -144,20 +142,20 @@ Return arrOperationInfo
 End Function
 
 Public Function GetSalesInfo() As String
-Dim decSalesInfo As String = String.Empty
+Dim strSalesInfo As String = String.Empty
 Dim cVendor As cVendor = Me.View.CurrentVendor
 
 If cVendor.cVendorSalesList IsNot Nothing Then
-decSalesInfo = cVendor.cVendorSalesList(0).EligibleFoodSales.ToString
+strSalesInfo = cVendor.cVendorSalesList(0).EligibleFoodSales.ToString
 End If
 
 ' With no sales list, this returns an empty string rather than a formatted zero.
-If String.IsNullOrEmpty(decSalesInfo) Then
-Return decSalesInfo
+If String.IsNullOrEmpty(strSalesInfo) Then
+Return strSalesInfo
 End If
 
         ' For example, 12345.6 becomes "$12,345.60".
-        Return Format(CDec(decSalesInfo), "$#,##0.00")
+        Return Format(CDec(strSalesInfo), "$#,##0.00")
 End Function
 
 ''' <summary>

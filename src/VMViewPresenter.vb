@@ -52,15 +52,15 @@ Public Class VMViewPresenter
     ''' Returns True when a loaded assembly's manifest module name matches the catalog's assembly
     ''' file, ignoring case and surrounding spaces. Returns False when nothing is loaded yet.
     ''' </summary>
-    Private Function CheckModuleLoaded(ByVal [module] As IModuleInfo) As Object
+    Private Function CheckModuleLoaded(ByVal [module] As IModuleInfo) As Boolean
         Dim bFound As Boolean
 
         'Step through each module that has already been loaded to see if this module has been loaded.
-        Dim li As IList(Of Microsoft.Practices.CompositeUI.Services.LoadedModuleInfo) = _
+        Dim loadedModules As IList(Of Microsoft.Practices.CompositeUI.Services.LoadedModuleInfo) = _
                        MyBase.WorkItem.Services.Get(Of Microsoft.Practices.CompositeUI.Services.IModuleLoaderService).LoadedModules
 
-        For Each moduleInfo As Microsoft.Practices.CompositeUI.Services.LoadedModuleInfo In li
-            bFound = moduleInfo.Assembly.ManifestModule.Name.Trim().Equals([module].AssemblyFile.ToString().Trim(), StringComparison.CurrentCultureIgnoreCase)
+        For Each moduleInfo As Microsoft.Practices.CompositeUI.Services.LoadedModuleInfo In loadedModules
+            bFound = moduleInfo.Assembly.ManifestModule.Name.Trim().Equals([module].AssemblyFile.Trim(), StringComparison.CurrentCultureIgnoreCase)
             'if the module has already been loaded then bFound will equal true and we will exit the loop.
             If bFound Then
                 Exit For
@@ -126,11 +126,7 @@ Public Class VMViewPresenter
                 ' FIS load
                 MyBase.WorkItem.Services.Get(Of IModuleInfoStore)(True).SetCatalogPath("VMEBTCatalog.xml")
 
-                Dim enumeratorFIS As IModuleEnumerator = MyBase.WorkItem.Services.Get(Of IModuleEnumerator)(True)
-
                 Dim moduleToLoadFIS As IModuleInfo() = enumerator.EnumerateModules()
-
-                Dim loaderSvcFIS As IModuleLoaderService = MyBase.WorkItem.Services.Get(Of Microsoft.Practices.CompositeUI.Services.IModuleLoaderService)()
 
                 For Each moduleInfo As IModuleInfo In moduleToLoadFIS
 
@@ -145,11 +141,7 @@ Public Class VMViewPresenter
                 'FI load
                 MyBase.WorkItem.Services.Get(Of IModuleInfoStore)(True).SetCatalogPath("VMFICatalog.xml")
 
-                Dim enumeratorFI As IModuleEnumerator = MyBase.WorkItem.Services.Get(Of IModuleEnumerator)(True)
-
                 Dim moduleToLoadFI As IModuleInfo() = enumerator.EnumerateModules()
-
-                Dim loaderSvcFI As IModuleLoaderService = MyBase.WorkItem.Services.Get(Of Microsoft.Practices.CompositeUI.Services.IModuleLoaderService)()
 
                 For Each moduleInfo As IModuleInfo In moduleToLoadFI
 
