@@ -28,7 +28,7 @@ Partial Public Class VMView : Inherits UserControl
             _presenter = value
 
             '  set a reference to this view (ourself) in the presenter
-            _presenter.View = CType(Me, IVMView)
+            _presenter.View = Me
 
         End Set
     End Property

@@ -165,10 +165,10 @@ Public Class VMViewPresenter
     ''' </summary>
     <EventSubscription("ClinicChanged", Thread:=ThreadOption.UserInterface)> _
     Public Sub OnClinicChanged(ByVal sender As Object, ByVal e As TALMEBEX.Infrastructure.Interface.EventArgs(Of String))
-        Dim exWkspace As OutlookBarWorkspace = Me.WorkItem.Workspaces("LeftWorkspace")
+        Dim leftWorkspace As OutlookBarWorkspace = Me.WorkItem.Workspaces("LeftWorkspace")
 
         Dim accessChange As Boolean = GetAccess()
-        exWkspace.EnableSmartPart(Me.View, accessChange)
+        leftWorkspace.EnableSmartPart(Me.View, accessChange)
 
 
         If Not e.Data Is Nothing AndAlso e.Data.Equals("VM") AndAlso Me._navigationView IsNot Nothing Then
@@ -180,7 +180,7 @@ Public Class VMViewPresenter
             Else ' Close
                 ' Other subscribers that receive the same args after this one no longer see "VM".
                 e.Data = Nothing
-                exWkspace.Close(Me._navigationView)
+                leftWorkspace.Close(Me._navigationView)
 
                 ' Disposed and cleared so the next LoadVM builds a fresh view. Modules already
                 ' loaded are skipped then.
