@@ -1,4 +1,3 @@
-Imports TALMEBEX.VMViewModule.Constants
 Imports TALMEBEX.Infrastructure.Interface.BusinessEntities
 Imports Microsoft.Practices.CompositeUI.SmartParts
 Imports TALMEBEX.Infrastructure.Control
@@ -8,7 +7,6 @@ Partial Public Class NavigationView
     Inherits System.Windows.Forms.UserControl
     Implements INavigationView
 
-    Private _currentScreenNode As String = String.Empty
     Private _wicExtender As New WICExtender()
     Private _loadScreen As Boolean = False
     Private _presenter As NavigationViewPresenter = Nothing
@@ -363,7 +361,6 @@ Partial Public Class NavigationView
         ' prep context for the nodes
         OnVendorChanged()
 
-        _currentScreenNode = String.Empty
         ' Taken off so the jump to the start page skips the move checks and can't be refused by
         ' the open screen or a running process. OnAfterSelectNode still runs.
         RemoveHandler tvwVMMenu.BeforeSelect, AddressOf OnBeforeSelectNode
